@@ -1,0 +1,49 @@
+Imports System.Text
+
+Namespace Feature
+	''' <summary>
+	''' class to handle generic curves
+	''' </summary>
+	Public Class GenericCurve
+		Inherits Point
+
+		Sub New(name As String, alignment As String, arm As Arm, definedMeasured As EDefinedMeasured, point As Vector, normal As Vector)
+			MyBase.New(name, alignment, arm, definedMeasured, point, normal)
+		End Sub
+
+		''' <summary>
+		''' A generic curve is neither a point feature nor a linear feature.
+		''' </summary>
+		Public Overrides ReadOnly Property IsPointFeature() As Boolean
+			Get
+				Return False
+			End Get
+		End Property
+
+		Public Overrides ReadOnly Property IsLinearFeature() As Boolean
+			Get
+				Return False
+			End Get
+		End Property
+
+		''' <summary>
+		''' Only the coordinate and normal are written, then a newline.
+		''' </summary>
+		Public Overrides Function GetDmisDefine() As String
+			Dim dmi As New StringBuilder()
+			dmi.Append("F(")
+			dmi.Append(Name)
+			dmi.Append(")=FEAT/GCURVE,CART,")
+			dmi.Append(Coordinate)
+			dmi.Append(",")
+			dmi.Append(Normal.ToVectorString)
+			dmi.Append(Environment.NewLine)
+			Return dmi.ToString()
+		End Function
+
+		Public Overrides Function Clone() As Object
+			Return New GenericCurve(Name, AlignmentName, Arm, DefinedMeasured, Coordinate, Normal)
+		End Function
+
+	End Class
+End Namespace

@@ -1,0 +1,12 @@
+Namespace Tolerance
+    Public Class Length
+        Inherits Tolerances.BaseTolerance
+
+        ''' <summary>
+        ''' No own fields. GetToleranceType returns "Length" for type filtering.
+        ''' </summary>
+        Public Sub New(name As String, arm As Arm, lowerTolerance As Double, upperTolerance As Double)
+            MyBase.New(name, arm, lowerTolerance, upperTolerance)
+        End Sub
+    End Class
+End Namespace

@@ -1,0 +1,18 @@
+#Region "Imports"
+
+Imports BasisLib.Constants
+#End Region ' Imports
+
+Namespace Tolerance
+    Public Class Width
+        Inherits Tolerances.BaseTolerance
+
+        ''' <summary>
+        ''' No own fields. GetToleranceType returns "Width" for type filtering.
+        ''' </summary>
+        Public Sub New(name As String, arm As Arm, lowerTolerance As Double, upperTolerance As Double)
+            MyBase.New(name, arm, lowerTolerance, upperTolerance)
+        End Sub
+
+    End Class
+End Namespace
