@@ -1,4 +1,4 @@
-Module generic
+Module Utilities
     ''' <summary>
     ''' ByRef property arguments, as GaussJordan passes them, are written back after the call.
     ''' </summary>
