@@ -27,6 +27,24 @@ Public Class ToleranceTests
     End Sub
 
     <Fact>
+    Public Sub CurrentFollowsAddAndTheItemFoundByEquality()
+        Dim ts As New Tolerances()
+        Dim t As New Diameter("D1", Master, -0.1, 0.1)
+        ts.Add(t)
+        Assert.Same(t, ts.Current)
+        Dim second As New Diameter("D1", Slave, -0.2, 0.2)
+        ts.Add(second)
+        Assert.Same(second, ts.Current)
+        Assert.Same(t, ts(New Diameter("other", Master, -0.1, 0.1)))
+        Assert.Same(t, ts.Current)
+        Dim replacement As New Diameter("D1", Master, -0.3, 0.3)
+        ts.Current = replacement
+        Assert.Same(replacement, ts("D1:M Master Arm"))
+        Assert.Same(second, ts("D1:S Slave Arm"))
+        Assert.Equal(2, ts.Cast(Of Tolerances.BaseTolerance).Count())
+    End Sub
+
+    <Fact>
     Public Sub ItemByLabelSearchesAlternateNamesOnThatArm()
         Dim ts As New Tolerances()
         Dim onMaster As New Diameter("D1", Master, -0.1, 0.1)

@@ -33,6 +33,21 @@ Public Class VariableTests
     End Sub
 
     <Fact>
+    Public Sub CurrentIsTheVariableStoredUnderTheAddedKey()
+        Dim vars As New Variables()
+        vars.Clear()
+        Dim v As New TypeDouble("V1", Master, 2.5)
+        vars.Add(v)
+        Assert.Same(v, vars.Current)
+        vars.Add(New TypeDouble("V1", Master, 9))
+        Assert.Same(v, vars.Current)
+        Dim replacement As New TypeDouble("V1", Master, 4)
+        vars.Current = replacement
+        Assert.Same(replacement, vars(Master, "V1"))
+        Assert.Equal(1, vars.Cast(Of Variables.BaseVariable).Count())
+    End Sub
+
+    <Fact>
     Public Sub EachTypeWritesItsDeclaration()
         Assert.Equal("DECL/BOOL,", New TypeBoolean("b", Master).GetTypeDeclarationName)
         Assert.Equal("DECL/CHAR,3,", New TypeChar("c", Master, "ABC").GetTypeDeclarationName)

@@ -22,7 +22,7 @@ Namespace Tolerance
         Private ReadOnly _toleranceList As Generic.Dictionary(Of String, BaseTolerance) = New Generic.Dictionary(Of String, BaseTolerance)
         ''' ----------------------------------------------------------------------------------------------------
         ''' <summary>
-        ''' Name der aktuellen Toleranz
+        ''' Schlüssel (Name:Arm) der aktuellen Toleranz
         ''' </summary>
         ''' ----------------------------------------------------------------------------------------------------
         Private _current As String
@@ -135,7 +135,7 @@ Namespace Tolerance
                     _toleranceList(newTolerance.Name & ":" & newTolerance.Arm.ToString()) = newTolerance
                 End If
                 ' The added tolerance becomes current, even when it replaced an existing entry.
-                _current = newTolerance.Name
+                _current = newTolerance.Name & ":" & newTolerance.Arm.ToString()
             Else
                 ' Nothing is rejected here rather than failing later on the key.
                 Throw New ArgumentException("newTolerance ist nothing")
@@ -189,12 +189,12 @@ Namespace Tolerance
         ''' ----------------------------------------------------------------------------------------------------
         Default Public ReadOnly Property Item(indexTolerance As BaseTolerance) As BaseTolerance
             Get
-                ' Reading this property also sets _current to the found tolerance's name. Returns
+                ' Reading this property also sets _current to the found tolerance's key. Returns
                 ' Nothing when no tolerance is equal.
-                For Each oTolerance As BaseTolerance In _toleranceList.Values
-                    If oTolerance.IsEquals(indexTolerance) Then
-                        _current = oTolerance.Name
-                        Return oTolerance
+                For Each oTolerance As KeyValuePair(Of String, BaseTolerance) In _toleranceList
+                    If oTolerance.Value.IsEquals(indexTolerance) Then
+                        _current = oTolerance.Key
+                        Return oTolerance.Value
                     End If
                 Next
                 Return Nothing

@@ -143,8 +143,8 @@ Namespace Variable
             If Not VariableList.ContainsKey(variable.Name & ":" & variable.Arm.ToString()) Then
                 Call VariableList.Add(variable.Name & ":" & variable.Arm.ToString(), variable)
             End If
-            ' The name becomes current even when the variable was dropped.
-            _current = variable.Name
+            ' The key becomes current even when the variable was dropped.
+            _current = variable.Name & ":" & variable.Arm.ToString()
         End Sub
 
         ''' ------------------------------------------------------------------------------------------------------
