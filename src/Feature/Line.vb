@@ -96,7 +96,7 @@ Namespace Feature
 		End Function
 
 		Public Overrides Function Clone() As Object
-			Return New Line(Name, AlignmentName, Arm, DefinedMeasured, Coordinate, _bound, Normal, _surface)
+			Return New Line(Name, AlignmentName, Arm, DefinedMeasured, Coordinate, _bound, If(_bound = Constants.EBound.Bounded, GetEndpoint, Normal), _surface)
 		End Function
 
 	End Class
