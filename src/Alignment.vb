@@ -249,7 +249,7 @@ Public Class Alignment
             winkel = (Math.Atan(-dir.J / -dir.K) * 180 / Math.PI) + 90
         End If
         If (Math.Abs(dir.J) < 0.0000001) And (Math.Abs(dir.K) < 0.0000001) Then winkel = 0
-        If (Math.Abs(dir.J) < 0.0000001) And (dir.K < 0) Then winkel = 180
+        If (Math.Abs(dir.K) < 0.0000001) And (dir.J < 0) Then winkel = 180
 
         If Math.Abs(winkel) > 0.01 Then
             AddRotateXValue(name, winkel)
@@ -280,6 +280,7 @@ Public Class Alignment
         End If
         If (Math.Abs(dir.I) < 0.0000001) And (Math.Abs(dir.J) < 0.0000001) Then winkel = 0
         If (Math.Abs(dir.I) < 0.0000001) And (dir.J < 0) Then winkel = 180
+        If (Math.Abs(dir.J) < 0.0000001) And (dir.I < 0) Then winkel = -90
 
         If Math.Abs(winkel) > 0.01 Then
             AddRotateZValue(name, winkel)
@@ -448,7 +449,7 @@ Public Class Alignment
         End If
         ' The direction lies along Y+, the opposite of the target, hence 180.
         If (dir.J > 0) And (Math.Abs(dir.K) < 0.0000001) Then winkel = 180
-        If (Math.Abs(dir.J) < 0.0000001) And (dir.K > 0) Then winkel = 0
+        If (Math.Abs(dir.J) < 0.0000001) And (Math.Abs(dir.K) < 0.0000001) Then winkel = 0
 
         If Math.Abs(winkel) > 0.01 Then
             AddRotateXValue(name, winkel)
@@ -478,6 +479,7 @@ Public Class Alignment
         If (Math.Abs(dir.I) < 0.0000001) And (Math.Abs(dir.J) < 0.0000001) Then winkel = 0
         ' The direction lies along Y+, the opposite of the target, hence 180.
         If (Math.Abs(dir.I) < 0.0000001) And (dir.J > 0) Then winkel = 180
+        If (Math.Abs(dir.J) < 0.0000001) And (dir.I < 0) Then winkel = 90
 
         If Math.Abs(winkel) > 0.01 Then
             AddRotateZValue(name, winkel)

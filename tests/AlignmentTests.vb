@@ -63,14 +63,65 @@ Public Class AlignmentTests
         Assert.Equal("A1", alignment.Current.Name)
     End Sub
 
+    Private Shared ReadOnly X As New Vector(1, 0, 0)
+    Private Shared ReadOnly Y As New Vector(0, 1, 0)
+    Private Shared ReadOnly Z As New Vector(0, 0, 1)
+
+    ' Each function with the two axes of its rotation plane and its target direction.
+    Private Shared ReadOnly RotateFunctions As (Turn As Func(Of Alignment, Vector, Double), U As Vector, V As Vector, Target As Vector)() = {
+        (Function(a, d) a.RotateAroundYtoXPlusDir("R", d), X, Z, X),
+        (Function(a, d) a.RotateAroundYtoXMinusDir("R", d), X, Z, -X),
+        (Function(a, d) a.RotateAroundYtoZPlusDir("R", d), X, Z, Z),
+        (Function(a, d) a.RotateAroundYtoZMinusDir("R", d), X, Z, -Z),
+        (Function(a, d) a.RotateAroundZtoXPlusDir("R", d), X, Y, X),
+        (Function(a, d) a.RotateAroundZtoXMinusDir("R", d), X, Y, -X),
+        (Function(a, d) a.RotateAroundZtoYPlusDir("R", d), X, Y, Y),
+        (Function(a, d) a.RotateAroundZtoYMinusDir("R", d), X, Y, -Y),
+        (Function(a, d) a.RotateAroundXtoYPlusDir("R", d), Y, Z, Y),
+        (Function(a, d) a.RotateAroundXtoYMinusDir("R", d), Y, Z, -Y),
+        (Function(a, d) a.RotateAroundXtoZPlusDir("R", d), Y, Z, Z),
+        (Function(a, d) a.RotateAroundXtoZMinusDir("R", d), Y, Z, -Z)}
+
     <Fact>
-    Public Sub RotateToDirectionAddsTheTurnAndReturnsItsNegation()
+    Public Sub RotateToDirectionTurnsEveryDirectionOntoItsTarget()
+        For Each f In RotateFunctions
+            Dim directions As New List(Of Vector)
+            For degree As Integer = 0 To 345 Step 15
+                directions.Add(Math.Cos(degree * Math.PI / 180) * f.U + Math.Sin(degree * Math.PI / 180) * f.V)
+            Next
+            For Each axis As Vector In {f.U, f.V, -f.U, -f.V}
+                Dim other As Vector = If(Math.Abs(Vector.DotProduct(axis, f.U)) > 0.5, f.V, f.U)
+                directions.AddRange({axis, axis + 0.000000001 * other, axis - 0.000000001 * other})
+            Next
+            For Each dir As Vector In directions
+                Dim alignment As New Alignment()
+                Dim angle As Double = f.Turn(alignment, dir)
+                Dim turned As Vector = alignment.GetLocalizedVector(dir)
+                Assert.True((turned - f.Target).Length() < 0.0001, $"{f.Target} from {dir.ToVectorString}: {turned}")
+                Assert.Equal(alignment.Count = 0, Math.Abs(angle) <= 0.01)
+            Next
+        Next
+    End Sub
+
+    <Theory>
+    <InlineData(8, 0, -1, 0, "XAXIS, 180.000", -180)>
+    <InlineData(8, 0, 0, -1, "XAXIS, 90.000", -90)>
+    <InlineData(8, 0, 0.000000001, -1, "XAXIS, 90.000", -90)>
+    <InlineData(6, -1, 0, 0, "ZAXIS, -90.000", 90)>
+    <InlineData(9, 0, 0, 1, "XAXIS, 90.000", -90)>
+    <InlineData(9, 0, 0.000000001, 1, "XAXIS, 90.000", -90)>
+    <InlineData(9, 0, -0.000000001, 1, "XAXIS, 90.000", -90)>
+    <InlineData(7, -1, 0, 0, "ZAXIS, 90.000", -90)>
+    Public Sub RotateToDirectionWritesTheTurn(index As Integer, i As Double, j As Double, k As Double, command As String, expected As Double)
         Dim alignment As New Alignment()
-        Assert.Equal(-90.0, alignment.RotateAroundYtoXPlusDir("R1", New Vector(0, 0, 1)), 6)
-        Assert.Equal("D(R1) = ROTATE / YAXIS, 90.000", alignment.Current.DmisCommand)
-        Assert.Equal(0.0, alignment.RotateAroundXtoYPlusDir("R2", New Vector(0, 1, 0)))
-        Assert.False(alignment.Exists("R2"))
-        Assert.Throws(Of ArgumentException)(Function() alignment.RotateAroundZtoXPlusDir("R3", Nothing))
+        Assert.Equal(expected, RotateFunctions(index).Turn(alignment, New Vector(i, j, k)), 4)
+        Assert.Equal("D(R) = ROTATE / " & command, alignment.Current.DmisCommand)
+    End Sub
+
+    <Fact>
+    Public Sub RotateToDirectionRefusesNothing()
+        Dim alignment As New Alignment()
+        Assert.Throws(Of ArgumentException)(Function() alignment.RotateAroundZtoXPlusDir("R", Nothing))
     End Sub
 
 End Class
