@@ -172,7 +172,7 @@ Public Class Sensors
 		End Property
 
 		Public Function Clone() As Object Implements ICloneable.Clone
-			Return New Sensor(_probeFile, _name, _arm, _tipNum, _center, _shankijk, _rot, _tilt, _diameter)
+			Return MemberwiseClone()
 		End Function
 	End Class
 

@@ -85,6 +85,9 @@ Public Class RegistryTests
         Assert.NotSame(second, copies(1))
         Assert.Equal("T2", copies(1).Name)
         Assert.Equal(3.0, copies(1).Diameter)
+        Assert.True(copies(1).HasCAxis)
+        Assert.Equal(45.0, copies(1).CAngle)
+        Assert.Equal("SIDE", copies(1).AlternativeName)
 
         sensors.Clear()
         Assert.Throws(Of ArgumentOutOfRangeException)(Function() sensors("probe.prb", "T1", Master))
