@@ -1,9 +1,27 @@
 Imports System.IO
 Imports System.Xml
+Imports System.Xml.Serialization
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class VectorTests
+
+    Friend Shared Function WriteXmlText(item As IXmlSerializable) As String
+        Dim text As New StringWriter()
+        Using writer As XmlWriter = XmlWriter.Create(text)
+            writer.WriteStartElement("Item")
+            item.WriteXml(writer)
+            writer.WriteEndElement()
+        End Using
+        Return text.ToString()
+    End Function
+
+    Friend Shared Sub ReadXmlText(item As IXmlSerializable, xml As String)
+        Using reader As XmlReader = XmlReader.Create(New StringReader(xml))
+            reader.MoveToContent()
+            item.ReadXml(reader)
+        End Using
+    End Sub
 
     Friend Shared Sub AssertVector(expected As Vector, actual As Vector, Optional precision As Integer = 6)
         Assert.Equal(expected.X, actual.X, precision)
@@ -94,26 +112,14 @@ Public Class VectorTests
 
     <Fact>
     Public Sub XmlAttributeRoundTripKeepsFiveDecimals()
-        Dim text As New StringWriter()
-        Using writer As XmlWriter = XmlWriter.Create(text)
-            writer.WriteStartElement("Point")
-            Call New Vector(1.23456789, -2, 3.5).WriteXml(writer)
-            writer.WriteEndElement()
-        End Using
-        Assert.Contains("Vector=""1.23457,-2.0,3.5""", text.ToString())
-
+        Dim xml As String = WriteXmlText(New Vector(1.23456789, -2, 3.5))
+        Assert.Contains("Vector=""1.23457,-2.0,3.5""", xml)
         Dim read As New Vector()
-        Using reader As XmlReader = XmlReader.Create(New StringReader(text.ToString()))
-            reader.MoveToContent()
-            read.ReadXml(reader)
-        End Using
+        ReadXmlText(read, xml)
         AssertVector(New Vector(1.23457, -2, 3.5), read, 9)
 
         Dim unparsed As New Vector(7, 8, 9)
-        Using reader As XmlReader = XmlReader.Create(New StringReader("<P Vector=""1,x,3""/>"))
-            reader.MoveToContent()
-            unparsed.ReadXml(reader)
-        End Using
+        ReadXmlText(unparsed, "<P Vector=""1,x,3""/>")
         AssertVector(New Vector(1, 0, 3), unparsed)
     End Sub
 
