@@ -80,9 +80,7 @@ Public Class Circle
         sb.Append(",")
         sb.Append(Normal.ToVectorString)
         sb.Append(",")
-        ' Appended in the current culture, so under a decimal-comma culture 12.5 becomes "12,5",
-        ' the same character that separates the fields.
-        sb.Append(Diameter)
+        sb.Append(Diameter.ToString(Globalization.CultureInfo.InvariantCulture))
         sb.Append(Environment.NewLine)
 
         Return sb.ToString

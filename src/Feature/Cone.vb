@@ -92,7 +92,7 @@ Namespace Feature
 			dmi.Append(",")
 			dmi.Append(Normal.ToVectorString)
 			dmi.Append(",")
-			dmi.Append(Angle)
+			dmi.Append(Angle.ToString(Globalization.CultureInfo.InvariantCulture))
 			dmi.Append(Environment.NewLine)
 
 			Return dmi.ToString()

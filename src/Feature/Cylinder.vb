@@ -38,12 +38,12 @@ Namespace Feature
 			dmi.Append(",")
 			dmi.Append(Normal.ToVectorString)
 			dmi.Append(",")
-			dmi.Append(Diameter)
+			dmi.Append(Diameter.ToString(Globalization.CultureInfo.InvariantCulture))
 			' Height is optional in the line. A zero or negative height is left out, so the line
 			' ends with the diameter.
 			If Height > 0 Then
 				dmi.Append(",")
-				dmi.Append(Height)
+				dmi.Append(Height.ToString(Globalization.CultureInfo.InvariantCulture))
 			End If
 			dmi.Append(Environment.NewLine)
 

@@ -30,7 +30,7 @@ Namespace Feature
 			dmi.Append(",")
 			dmi.Append(Normal.ToVectorString)
 			dmi.Append(",")
-			dmi.Append(Diameter)
+			dmi.Append(Diameter.ToString(Globalization.CultureInfo.InvariantCulture))
 			dmi.Append(Environment.NewLine)
 
 			Return dmi.ToString()

@@ -108,9 +108,9 @@ Namespace Feature
 			dmi.Append(",")
 			dmi.Append(SecondaryAxis.ToVectorString)
 			dmi.Append(",")
-			dmi.Append(Length)
+			dmi.Append(Length.ToString(Globalization.CultureInfo.InvariantCulture))
 			dmi.Append(",")
-			dmi.Append(Width)
+			dmi.Append(Width.ToString(Globalization.CultureInfo.InvariantCulture))
 			dmi.Append(Environment.NewLine)
 			Return dmi.ToString()
 		End Function
