@@ -88,7 +88,7 @@ Namespace Feature
 			dmi.Append(",CART,")
 			dmi.Append(Coordinate)
 			dmi.Append(",")
-			dmi.Append(Normal.ToVectorString)
+			dmi.Append(If(_bound = Constants.EBound.Bounded, GetEndpoint.ToString, Normal.ToVectorString))
 			dmi.Append(",")
 			dmi.Append(_surface.ToVectorString)
 			dmi.Append(Environment.NewLine)
