@@ -22,7 +22,7 @@ Public Class GenMatrix
                 _matrix(i, j) = 0.0
             Next
         Next
-        For i As Integer = 0 To _rows - 1
+        For i As Integer = 0 To Math.Min(_rows, _columns)
             _matrix(i, i) = 1.0
         Next
     End Sub
