@@ -68,6 +68,7 @@ Public Class Matrix
         ' A missing attribute or a count other than 16 leaves the matrix unchanged; an unparsable
         ' entry becomes 0. The inverse is not recalculated.
         Dim values As String() = reader.GetAttribute("Matrix")?.Split(","c)
+        reader.Skip()
         If values Is Nothing Then Return
         If values.Length = 16 Then
             ' i runs 0 to 15; i \ 4 is the row and i Mod 4 the column, so i = 6 is (1, 2).

@@ -46,6 +46,7 @@ Public Class Vector
     ''' </summary>
     Public Sub ReadXml(reader As XmlReader) Implements IXmlSerializable.ReadXml
         Dim dummy = reader.GetAttribute("Vector")
+        reader.Skip()
         Dim temp() As String = dummy.Split(","c)
         If temp.Length = 3 Then
             If Not Double.TryParse(temp(0), NumberStyles.Float, CultureInfo.InvariantCulture, X) Then X = 0

@@ -123,4 +123,18 @@ Public Class VectorTests
         AssertVector(New Vector(1, 0, 3), unparsed)
     End Sub
 
+    <Fact>
+    Public Sub ReadXmlLeavesTheReaderOnTheNextElement()
+        Using reader As XmlReader = XmlReader.Create(New StringReader("<H><V Vector=""1,2,3""/><M Matrix=""" & Matrix.GetTranslationMatrix(4, 5, 6).ToString() & """/><L/></H>"))
+            reader.ReadStartElement("H")
+            Dim v As New Vector()
+            v.ReadXml(reader)
+            Dim m As New Matrix()
+            m.ReadXml(reader)
+            Assert.Equal("L", reader.Name)
+            AssertVector(New Vector(1, 2, 3), v)
+            Assert.True(m = Matrix.GetTranslationMatrix(4, 5, 6))
+        End Using
+    End Sub
+
 End Class
