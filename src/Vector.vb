@@ -392,9 +392,8 @@ Public Class Vector
     Public Function ReplaceCoordinateDependingOnVector(newCoordinate As Double, dependencyVector As Vector, useSign As Boolean) As Vector
         If dependencyVector Is Nothing Then Throw New ArgumentException("DependencyVector ist nothing")
 
-        ' These comparisons are strict, unlike in GetCoordinateDependingOnVector, so a tie such as
-        ' (1,1,0), or a zero vector, matches no branch.
-        If Math.Abs(dependencyVector.I) > Math.Abs(dependencyVector.J) And Math.Abs(dependencyVector.I) > Math.Abs(dependencyVector.K) Then
+        ' As in GetCoordinateDependingOnVector, ties go to X, then Y: (1,1,0) replaces X.
+        If Math.Abs(dependencyVector.I) >= Math.Abs(dependencyVector.J) And Math.Abs(dependencyVector.I) >= Math.Abs(dependencyVector.K) Then
             ' With useSign the new value is negated when the dominant component is negative:
             ' dependency (0,0,-1) with 5 gives Z = -5.
             If useSign And dependencyVector.I < 0 Then
@@ -404,7 +403,7 @@ Public Class Vector
             End If
         End If
 
-        If Math.Abs(dependencyVector.J) > Math.Abs(dependencyVector.I) And Math.Abs(dependencyVector.J) > Math.Abs(dependencyVector.K) Then
+        If Math.Abs(dependencyVector.J) >= Math.Abs(dependencyVector.I) And Math.Abs(dependencyVector.J) >= Math.Abs(dependencyVector.K) Then
             If useSign And dependencyVector.J < 0 Then
                 Return New Vector(Me.X, -newCoordinate, Me.Z)
             Else
@@ -420,8 +419,7 @@ Public Class Vector
             End If
         End If
 
-        ' Reached only when the largest magnitude is tied; all three components then become
-        ' newCoordinate.
+        ' Reached only when a component is NaN; all three components then become newCoordinate.
         Return New Vector(newCoordinate, newCoordinate, newCoordinate)
     End Function
 

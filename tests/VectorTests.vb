@@ -99,7 +99,8 @@ Public Class VectorTests
         AssertVector(New Vector(-5, 2, 3), p.ReplaceCoordinateDependingOnVector(5, New Vector(-1, 0, 0), True))
         AssertVector(New Vector(1, -5, 3), p.ReplaceCoordinateDependingOnVector(5, New Vector(0, -1, 0.5), True))
         AssertVector(New Vector(1, 2, -5), p.ReplaceCoordinateDependingOnVector(5, New Vector(0, 0, -1), True))
-        AssertVector(New Vector(5, 5, 5), p.ReplaceCoordinateDependingOnVector(5, New Vector(1, 1, 0), True))
+        AssertVector(New Vector(5, 2, 3), p.ReplaceCoordinateDependingOnVector(5, New Vector(1, 1, 0), True))
+        AssertVector(New Vector(1, -5, 3), p.ReplaceCoordinateDependingOnVector(5, New Vector(0, -0.7, 0.7), True))
     End Sub
 
     <Fact>
