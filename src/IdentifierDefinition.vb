@@ -1,7 +1,7 @@
 Imports BasisLib.Constants
 Imports BasisLib.Utilities
 Imports BasisLib.Variable
-Imports BasisLib.Variables.Variables
+Imports BasisLib.Variable.Variables
 
 ''' <summary>
 '''Meas/Def

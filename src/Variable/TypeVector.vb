@@ -1,5 +1,5 @@
 Imports BasisLib.Constants
-Imports BasisLib.Variables.Variables
+Imports BasisLib.Variable.Variables
 
 Namespace Variable
 <System.Diagnostics.DebuggerDisplay("Name:{Name},Type:VECTOR,Arm:{Arm.tostring},Wert:{Value}")>
@@ -14,7 +14,7 @@ Public Class TypeVector
     End Sub
 
     Sub New(name As String, arm As Arm, value As Vector)
-        MyBase.new(name, arm)
+        MyBase.New(name, arm)
         _value = value
     End Sub
 
