@@ -7,8 +7,7 @@ Public Class Command
 
 	Public Property Arm() As Arm
 		Get
-			Dim ret As Arm = _arm
-			Return ret
+			Return _arm
 		End Get
 		Set(value As Arm)
 			_arm = value
@@ -17,8 +16,7 @@ Public Class Command
 
 	Public Property Dmis() As String
 		Get
-			Dim ret As String = _dmis
-			Return ret
+			Return _dmis
 		End Get
 		Set(value As String)
 			_dmis = value

@@ -40,8 +40,7 @@ Public Class Program
 
 	Default Public Property Item(lineNo As Integer) As Command
 		Get
-			Dim ret As Command = _program.Item(lineNo)
-			Return ret
+			Return _program.Item(lineNo)
 		End Get
 		Set(value As Command)
 			_program.Item(lineNo) = value

@@ -59,8 +59,7 @@ Public Class Sensors
 
 		Public Property ProbeFile() As String
 			Get
-				Dim ret As String = _probeFile
-				Return ret
+				Return _probeFile
 			End Get
 			Set(value As String)
 				_probeFile = value
@@ -69,8 +68,7 @@ Public Class Sensors
 
 		Public Property Name() As String
 			Get
-				Dim ret As String = _name
-				Return ret
+				Return _name
 			End Get
 			Set(value As String)
 				_name = value
@@ -79,8 +77,7 @@ Public Class Sensors
 
 		Public Property Arm() As Arm
 			Get
-				Dim ret As Arm = _arm
-				Return ret
+				Return _arm
 			End Get
 			Set(value As Arm)
 				_arm = value
@@ -89,8 +86,7 @@ Public Class Sensors
 
 		Public Property TipNum() As Integer
 			Get
-				Dim ret As Integer = _tipNum
-				Return ret
+				Return _tipNum
 			End Get
 			Set(value As Integer)
 				_tipNum = value
@@ -127,15 +123,13 @@ Public Class Sensors
 		''' </summary>
 		Public ReadOnly Property Length() As Double
 			Get
-				Dim ret As Double = _center.Length()
-				Return ret
+				Return _center.Length()
 			End Get
 		End Property
 
 		Public Property ShankIjk() As Vector
 			Get
-				Dim ret As Vector = _shankijk
-				Return ret
+				Return _shankijk
 			End Get
 			Set(value As Vector)
 				_shankijk = value
@@ -144,8 +138,7 @@ Public Class Sensors
 
 		Public Property Center() As Vector
 			Get
-				Dim ret As Vector = _center
-				Return ret
+				Return _center
 			End Get
 			Set(value As Vector)
 				_center = value
@@ -154,8 +147,7 @@ Public Class Sensors
 
 		Public Property Diameter() As Double
 			Get
-				Dim ret As Double = _diameter
-				Return ret
+				Return _diameter
 			End Get
 			Set(value As Double)
 				_diameter = value
@@ -192,8 +184,7 @@ Public Class Sensors
 	''' </summary>
 	Public Property Current() As Sensor
 		Get
-			Dim ret As Sensor = _sensorList(_current)
-			Return ret
+			Return _sensorList(_current)
 		End Get
 		Set(value As Sensor)
 			_sensorList(_current) = value

@@ -16,8 +16,7 @@ Namespace Feature
 
 		Public Property Height() As Double
 			Get
-				Dim ret As Double = _height
-				Return ret
+				Return _height
 			End Get
 			Set(value As Double)
 				_height = value

@@ -45,8 +45,7 @@ Namespace Feature
 
 		Public Property InnerOuter() As Constants.EInOut
 			Get
-				Dim ret As Constants.EInOut = _innerOuter
-				Return ret
+				Return _innerOuter
 			End Get
 			Set(value As Constants.EInOut)
 				_innerOuter = value

@@ -37,8 +37,7 @@ Namespace Feature
 
 		Public Property Coordinate() As Vector
 			Get
-				Dim ret As Vector = Me._coordinate
-				Return ret
+				Return Me._coordinate
 			End Get
 			Set(value As Vector)
 				_coordinate = value
@@ -47,8 +46,7 @@ Namespace Feature
 
 		Public Property Normal() As Vector
 			Get
-				Dim ret As Vector = Me._normal
-				Return ret
+				Return Me._normal
 			End Get
 			Set(value As Vector)
 				_normal = value
@@ -60,8 +58,7 @@ Namespace Feature
 		''' </summary>
 		Public Property X() As Double
 			Get
-				Dim ret As Double = _coordinate.X
-				Return ret
+				Return _coordinate.X
 			End Get
 			Set(value As Double)
 				_coordinate.X = value
@@ -70,8 +67,7 @@ Namespace Feature
 
 		Public Property Y() As Double
 			Get
-				Dim ret As Double = _coordinate.Y
-				Return ret
+				Return _coordinate.Y
 			End Get
 			Set(value As Double)
 				_coordinate.Y = value
@@ -80,8 +76,7 @@ Namespace Feature
 
 		Public Property Z() As Double
 			Get
-				Dim ret As Double = _coordinate.Z
-				Return ret
+				Return _coordinate.Z
 			End Get
 			Set(value As Double)
 				_coordinate.Z = value
@@ -93,8 +88,7 @@ Namespace Feature
 		''' </summary>
 		Public Property I() As Double
 			Get
-				Dim ret As Double = _normal.X
-				Return ret
+				Return _normal.X
 			End Get
 			Set(value As Double)
 				Normal.X = value
@@ -103,8 +97,7 @@ Namespace Feature
 
 		Public Property J() As Double
 			Get
-				Dim ret As Double = Normal.Y
-				Return ret
+				Return Normal.Y
 			End Get
 			Set(value As Double)
 				Normal.Y = value
@@ -113,8 +106,7 @@ Namespace Feature
 
 		Public Property K() As Double
 			Get
-				Dim ret As Double = Normal.Z
-				Return ret
+				Return Normal.Z
 			End Get
 			Set(value As Double)
 				Normal.Z = value

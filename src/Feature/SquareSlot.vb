@@ -39,8 +39,7 @@ Namespace Feature
 		''' </summary>
 		Public Property PrimaryAxis() As Vector
 			Get
-				Dim ret As Vector = Normal
-				Return ret
+				Return Normal
 			End Get
 			Set(value As Vector)
 				Normal = value
@@ -49,8 +48,7 @@ Namespace Feature
 
 		Public Property SecondaryAxis() As Vector
 			Get
-				Dim ret As Vector = _secondaryAxis
-				Return ret
+				Return _secondaryAxis
 			End Get
 			Set(value As Vector)
 				_secondaryAxis = value
@@ -59,8 +57,7 @@ Namespace Feature
 
 		Public Property Length() As Double
 			Get
-				Dim ret As Double = _length
-				Return ret
+				Return _length
 			End Get
 			Set(value As Double)
 				_length = value
@@ -69,8 +66,7 @@ Namespace Feature
 
 		Public Property Width() As Double
 			Get
-				Dim ret As Double = _width
-				Return ret
+				Return _width
 			End Get
 			Set(value As Double)
 				_width = value
