@@ -18,7 +18,7 @@ Namespace Variable
             <DebuggerBrowsable(DebuggerBrowsableState.Never)>
             Public Property Name() As String
                 Get
-                    Return CStr(_name)
+                    Return _name
                 End Get
                 Set(ByVal value As String)
                     _name = value
@@ -35,7 +35,7 @@ Namespace Variable
             <DebuggerBrowsable(DebuggerBrowsableState.Never)>
             Public Property Arm() As Arm
                 Get
-                    Return CType(_arm, Arm)
+                    Return _arm
                 End Get
                 Set(ByVal value As Arm)
                     ' A new Arm is built from the parts of the given one, so later changes to the
@@ -50,7 +50,7 @@ Namespace Variable
             <DebuggerBrowsable(DebuggerBrowsableState.Never)>
             Public Property IsAssigned() As Boolean
                 Get
-                    Return CBool(_isAssigned)
+                    Return _isAssigned
                 End Get
                 Set(ByVal value As Boolean)
                     _isAssigned = value
@@ -245,7 +245,7 @@ Namespace Variable
         <DebuggerBrowsable(DebuggerBrowsableState.Never)>
         Public Property Value() As Boolean
             Get
-                Return CBool(_value)
+                Return _value
             End Get
             Set(ByVal Value As Boolean)
                 _value = Value
@@ -300,7 +300,7 @@ Namespace Variable
         <DebuggerBrowsable(DebuggerBrowsableState.Never)>
         Public Property Value() As String
             Get
-                Return CStr(_value)
+                Return _value
             End Get
             Set(ByVal Value As String)
                 _value = Value
@@ -358,7 +358,7 @@ Namespace Variable
         <DebuggerBrowsable(DebuggerBrowsableState.Never)>
         Public Property Value() As Double
             Get
-                Return CDbl(_value)
+                Return _value
             End Get
             Set(ByVal Value As Double)
                 _value = Value
@@ -417,7 +417,7 @@ Namespace Variable
         <DebuggerBrowsable(DebuggerBrowsableState.Never)>
         Public Property Value() As Integer
             Get
-                Return CInt(_value)
+                Return _value
             End Get
             Set(ByVal Value As Integer)
                 _value = Value
@@ -475,7 +475,7 @@ Namespace Variable
         <DebuggerBrowsable(DebuggerBrowsableState.Never)>
         Public Property Value() As Long
             Get
-                Return CLng(_value)
+                Return _value
             End Get
             Set(ByVal Value As Long)
                 _value = Value
@@ -534,7 +534,7 @@ Namespace Variable
         <DebuggerBrowsable(DebuggerBrowsableState.Never)>
         Public Property Value() As Single
             Get
-                Return CSng(_value)
+                Return _value
             End Get
             Set(ByVal Value As Single)
                 _value = Value
