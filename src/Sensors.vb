@@ -245,10 +245,10 @@ Public Class Sensors
 	''' the current index is not carried over.
 	''' </summary>
 	Public Function Clone() As Object Implements ICloneable.Clone
-		Dim NewList As New List(Of Sensor)()
+		Dim newList As New List(Of Sensor)()
 		For Each tmp As Sensor In Me
-			NewList.Add(DirectCast(tmp.Clone(), Sensor))
+			newList.Add(DirectCast(tmp.Clone(), Sensor))
 		Next
-		Return NewList
+		Return newList
 	End Function
 End Class

@@ -45,13 +45,13 @@ Public Class Vector
     ''' check.
     ''' </summary>
     Public Sub ReadXml(reader As XmlReader) Implements IXmlSerializable.ReadXml
-        Dim dummy = reader.GetAttribute("Vector")
+        Dim attribute = reader.GetAttribute("Vector")
         reader.Skip()
-        Dim temp() As String = dummy.Split(","c)
-        If temp.Length = 3 Then
-            If Not Double.TryParse(temp(0), NumberStyles.Float, CultureInfo.InvariantCulture, X) Then X = 0
-            If Not Double.TryParse(temp(1), NumberStyles.Float, CultureInfo.InvariantCulture, Y) Then Y = 0
-            If Not Double.TryParse(temp(2), NumberStyles.Float, CultureInfo.InvariantCulture, Z) Then Z = 0
+        Dim values() As String = attribute.Split(","c)
+        If values.Length = 3 Then
+            If Not Double.TryParse(values(0), NumberStyles.Float, CultureInfo.InvariantCulture, X) Then X = 0
+            If Not Double.TryParse(values(1), NumberStyles.Float, CultureInfo.InvariantCulture, Y) Then Y = 0
+            If Not Double.TryParse(values(2), NumberStyles.Float, CultureInfo.InvariantCulture, Z) Then Z = 0
         End If
     End Sub
 
@@ -238,15 +238,15 @@ Public Class Vector
     ''' Each component must agree within 1E-7, so the relation is not transitive. Both operands are
     ''' dereferenced, so a Nothing operand throws NullReferenceException.
     ''' </summary>
-    Public Shared Operator =(ByVal firstVeector As Vector, ByVal secondVector As Vector) As Boolean
-        If Not (Math.Abs(firstVeector.X - secondVector.X) < 0.0000001) OrElse
-            Not (Math.Abs(firstVeector.Y - secondVector.Y) < 0.0000001) OrElse
-            Not (Math.Abs(firstVeector.Z - secondVector.Z) < 0.0000001) Then Return False
+    Public Shared Operator =(ByVal firstVector As Vector, ByVal secondVector As Vector) As Boolean
+        If Not (Math.Abs(firstVector.X - secondVector.X) < 0.0000001) OrElse
+            Not (Math.Abs(firstVector.Y - secondVector.Y) < 0.0000001) OrElse
+            Not (Math.Abs(firstVector.Z - secondVector.Z) < 0.0000001) Then Return False
         Return True
     End Operator
 
-    Public Shared Operator <>(ByVal firstVeector As Vector, ByVal secondVector As Vector) As Boolean
-        Return Not firstVeector = secondVector
+    Public Shared Operator <>(ByVal firstVector As Vector, ByVal secondVector As Vector) As Boolean
+        Return Not firstVector = secondVector
     End Operator
 
     ''' <summary>

@@ -30,17 +30,17 @@ Namespace Feature
 		''' Writes name, coordinate and normal on one line ended by a newline.
 		''' </summary>
 		Public Overrides Function GetDmisDefine() As String
-			Dim dmii As New StringBuilder()
+			Dim dmi As New StringBuilder()
 
-			dmii.Append("F(")
-			dmii.Append(Name)
-			dmii.Append(")=FEAT/PLANE,CART,")
-			dmii.Append(Coordinate)
-			dmii.Append(",")
-			dmii.Append(Normal.ToVectorString)
-			dmii.Append(Environment.NewLine)
+			dmi.Append("F(")
+			dmi.Append(Name)
+			dmi.Append(")=FEAT/PLANE,CART,")
+			dmi.Append(Coordinate)
+			dmi.Append(",")
+			dmi.Append(Normal.ToVectorString)
+			dmi.Append(Environment.NewLine)
 
-			Return dmii.ToString()
+			Return dmi.ToString()
 		End Function
 
 		Public Overrides Function Clone() As Object

@@ -144,7 +144,7 @@ Namespace Feature
 		Public Overrides Function GetDmisDefine() As String
 			Dim dmi As New StringBuilder()
 			dmi.Append("F(")
-			dmi.Append(name)
+			dmi.Append(Name)
 			dmi.Append(")=FEAT/POINT,CART,")
 			dmi.Append(Coordinate)
 			dmi.Append(",")
@@ -157,7 +157,7 @@ Namespace Feature
 		''' Clone passes the current coordinate and normal to the new point.
 		''' </summary>
 		Public Overrides Function Clone() As Object
-			Return New Point(name, AlignmentName, Arm, DefinedMeasured, Coordinate, Normal)
+			Return New Point(Name, AlignmentName, Arm, DefinedMeasured, Coordinate, Normal)
 		End Function
 	End Class
 End Namespace
