@@ -72,7 +72,7 @@ Public Class Matrix
         If values Is Nothing Then Return
         If values.Length = 16 Then
             ' i runs 0 to 15; i \ 4 is the row and i Mod 4 the column, so i = 6 is (1, 2).
-            For i As Integer = 0 To 3 * 4 + 3
+            For i As Integer = 0 To 15
                 If Not Double.TryParse(values(i), Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, New Globalization.CultureInfo("en-US"), _matrix(i \ 4, i Mod 4)) Then
                     _matrix(i \ 4, i Mod 4) = 0.0
                 End If
@@ -83,20 +83,19 @@ Public Class Matrix
     Public Overrides Function ToString() As String
         Dim tempStr As String = String.Empty
 
-        For i As Integer = 0 To 3 * 4 + 3
+        For i As Integer = 0 To 15
             ' en-US keeps '.' as the decimal separator, so it cannot clash with the comma list. At
             ' most five decimals are kept: 0.1234567 writes as 0.12346.
             tempStr &= _matrix(i \ 4, i Mod 4).ToString("0.0####", New Globalization.CultureInfo("en-US")) & ","
         Next i
 
         ' Drops the trailing comma; the string always holds 16 entries.
-        tempStr = tempStr.Substring(0, tempStr.Length - 1)
-        Return tempStr
+        Return tempStr.Substring(0, tempStr.Length - 1)
     End Function
 
     Default Public Property Index(row As Integer, column As Integer) As Double
         Get
-            Return (_matrix(row, column))
+            Return _matrix(row, column)
         End Get
         Set(value As Double)
             _matrix(row, column) = value

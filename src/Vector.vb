@@ -292,9 +292,7 @@ Public Class Vector
     End Function
 
     Public Function Length() As Double
-        Dim dLength As Double = Math.Sqrt((_xir * _xir) + (_yja * _yja) + (_zkh * _zkh))
-
-        Return dLength
+        Return Math.Sqrt((_xir * _xir) + (_yja * _yja) + (_zkh * _zkh))
     End Function
 
     ''' <summary>
@@ -302,8 +300,7 @@ Public Class Vector
     ''' </summary>
     Public Function Normalize() As Vector
         Dim dLength As Double = Length()
-        Dim vector As New Vector(_xir / dLength, _yja / dLength, _zkh / dLength)
-        Return vector
+        Return New Vector(_xir / dLength, _yja / dLength, _zkh / dLength)
     End Function
 
     ''' <summary>

@@ -87,7 +87,7 @@ Namespace Tolerance
                     ' alternate name, the result depends on dictionary order. Returns Nothing when
                     ' there is no match.
                     If oList.Count > 0 Then
-                        Item = FindByAlternateName(oArm, oName)(0)
+                        Item = oList(0)
                     Else
                         Item = Nothing
                     End If
