@@ -560,7 +560,7 @@ Namespace Tolerance
                 End Get
             End Property
 
-#End Region ' Proberties
+#End Region ' Properties
             ''' ----------------------------------------------------------------------------------------------------
             ''' <summary>
             ''' Prüft ob die Toleranzen gleich sind (Alle Felder, inkl. der Toleranzwerte, aber ohne Name)
